@@ -1,0 +1,31 @@
+using Microsoft.VisualBasic.CompilerServices;
+using System.Data.SqlClient;
+using Agenda.Configuracion;
+
+namespace Agenda.Datos
+{
+    [StandardModule]
+    internal sealed class General
+    {
+        private const string consKeyDefaultCnnString = "DefaultCnnString";
+
+        /// <summary>
+        /// Returns a new, unopened connection built from the DefaultCnnString setting; the caller
+        /// must open and dispose it.
+        /// </summary>
+        public static SqlConnection CreateConnection()
+        {
+            string value = "";
+
+            value = ConfigManager.GetValue(consKeyDefaultCnnString);
+            SqlConnection cnn = new SqlConnection();
+
+            try {
+                cnn.ConnectionString = ConfigManager.GetValue(consKeyDefaultCnnString);
+                return cnn;
+            } finally {
+                cnn = null;
+            }
+        }
+    }
+}
