@@ -48,6 +48,7 @@ void Serve(TcpClient client)
         {
             byte[] reply = type switch
             {
+                // PRELOGIN answer: VERSION 15.0.2000, ENCRYPTION not supported (no TLS).
                 0x12 => [0x00, 0x00, 0x0B, 0x00, 0x06, 0x01, 0x00, 0x11, 0x00, 0x01, 0xFF, 15, 0, 0x07, 0xD0, 0, 0, 0x02],
                 0x10 => LoginAck(),
                 0x03 => Rpc(body),
