@@ -22,12 +22,12 @@ namespace Agenda.Datos
                     cmd.CommandText = "CitasAdd";
                     // AddWithValue infers the SQL type from the value; a null string property
                     // leaves the parameter without a value, so the procedure call fails unless the
-                    // field is set.
+                    // field is set. An outcome not yet recorded is sent as DBNull.
                     cmd.Parameters.AddWithValue("@IdContacto", item.IdContacto);
                     cmd.Parameters.AddWithValue("@Tema", item.Tema);
                     cmd.Parameters.AddWithValue("@Fecha", item.Fecha);
                     cmd.Parameters.AddWithValue("@Estado", item.Estado);
-                    cmd.Parameters.AddWithValue("@ResultadoReunion", item.ResultadoReunion);
+                    cmd.Parameters.AddWithValue("@ResultadoReunion", (object)item.ResultadoReunion ?? DBNull.Value);
                     // The scalar is taken as the new meeting's id, so CitasAdd must select that id
                     // as the first column of its first row; a null result gives 0.
                     return Convert.ToInt32(cmd.ExecuteScalar());
@@ -54,7 +54,7 @@ namespace Agenda.Datos
                     cmd.Parameters.AddWithValue("@Tema", item.Tema);
                     cmd.Parameters.AddWithValue("@Fecha", item.Fecha);
                     cmd.Parameters.AddWithValue("@Estado", item.Estado);
-                    cmd.Parameters.AddWithValue("@ResultadoReunion", item.ResultadoReunion);
+                    cmd.Parameters.AddWithValue("@ResultadoReunion", (object)item.ResultadoReunion ?? DBNull.Value);
                     cmd.ExecuteNonQuery();
                 }
             }

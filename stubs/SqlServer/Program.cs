@@ -124,8 +124,12 @@ byte[] Rpc(byte[] body)
         while (r.BaseStream.Position < body.Length)
         {
             var parameterName = new string(r.ReadChars(r.ReadByte()));
-            r.ReadByte();
+            // Status bit 0x02 asks for the parameter's default; the schema's procedures declare
+            // none, so such a parameter is one not supplied, as SQL Server answers.
+            bool useDefault = (r.ReadByte() & 0x02) != 0;
             parameters.Add(new SqliteParameter(parameterName, ReadValue(r) ?? DBNull.Value));
+            if (useDefault)
+                throw new InvalidOperationException($"Procedure or function '{name}' expects parameter '{parameterName}', which was not supplied.");
         }
         if (!procedures.TryGetValue(name, out var statements))
             throw new InvalidOperationException($"Could not find stored procedure '{name}'.");

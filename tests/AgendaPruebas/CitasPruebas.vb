@@ -30,6 +30,10 @@ Public Class CitasPruebas
         Assert.Equal(item.Fecha, leida.Fecha)
         Assert.Equal(Cita.EstadoCita.Asistida, leida.Estado)
         Assert.Equal("Acuerdo firmado", leida.ResultadoReunion)
+
+        Dim sinResultado = NuevaCita(New Date(2026, 3, 15))
+        sinResultado.ResultadoReunion = Nothing
+        Assert.Equal("", Assert.Single(citas.GetOne(citas.Add(sinResultado))).ResultadoReunion)
     End Sub
 
     <Fact>
@@ -48,6 +52,10 @@ Public Class CitasPruebas
         Assert.Equal(item.Fecha, leida.Fecha)
         Assert.Equal(Cita.EstadoCita.Cancelada, leida.Estado)
         Assert.Equal("Aplazada", leida.ResultadoReunion)
+
+        item.ResultadoReunion = Nothing
+        citas.Update(item)
+        Assert.Equal("", Assert.Single(citas.GetOne(item.Id)).ResultadoReunion)
     End Sub
 
     <Fact>
