@@ -15,9 +15,6 @@ namespace Agenda.Datos
         /// </summary>
         public static SqlConnection CreateConnection()
         {
-            string value = "";
-
-            value = ConfigManager.GetValue(consKeyDefaultCnnString);
             SqlConnection cnn = new SqlConnection();
 
             try {
