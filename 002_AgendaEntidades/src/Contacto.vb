@@ -11,7 +11,7 @@ End Class
 
 <Serializable()> _
 Public Class Contacto
-    Private mid As Integer
+    Private mId As Integer
     Private mNombre As String
     Private mApellido As String
     Private mDomicilio As String
@@ -26,7 +26,7 @@ Public Class Contacto
     ''' Nothing.
     ''' </summary>
     Public Sub Reset()
-        mid = 0
+        mId = 0
         mApellido = ""
         mNombre = ""
         mDomicilio = ""
@@ -39,10 +39,10 @@ Public Class Contacto
 
     Public Property Id() As Integer
         Get
-            Return mid
+            Return mId
         End Get
         Set(ByVal Value As Integer)
-            mid = Value
+            mId = Value
         End Set
     End Property
     Public Property Nombre() As String
