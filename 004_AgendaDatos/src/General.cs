@@ -1,11 +1,9 @@
-using Microsoft.VisualBasic.CompilerServices;
 using System.Data.SqlClient;
 using Agenda.Configuracion;
 
 namespace Agenda.Datos
 {
-    [StandardModule]
-    internal sealed class General
+    internal static class General
     {
         private const string consKeyDefaultCnnString = "DefaultCnnString";
 
